@@ -132,7 +132,7 @@ Partial Module GM
     End Function
 
     Public Function GetPinYin(ByVal Sor As String) As String
-        Dim i As Integer, Dr() As DSet.PinyinRow, Rt As DSet.PinyinRow, CW As String, C As Char, SPre As Char, Tone As String = "", Spell As String = "", PreNum As Boolean = False
+        Dim Dr() As DSet.PinyinRow, CW As String, C As Char, SPre As Char, Tone As String = "", Spell As String = "", PreNum As Boolean = False
         Sor = StrConv(Sor, vbTraditionalChinese, &H804)
         For Each C In Sor.Trim.ToCharArray()
             If Tone = "" Then
@@ -144,8 +144,7 @@ Partial Module GM
             If Not Char.IsDigit(C) And Not Char.IsUpper(C) And Not Char.IsLower(C) And Not Char.IsPunctuation(C) And Not Char.IsSeparator(C) And Not Char.IsWhiteSpace(C) And Not Char.IsSymbol(C) Then
                 Dr = GDS.Pinyin.Select("CWord='" & C & "'")
                 If Dr.Length > 0 Then
-                    Rt = Dr(0)
-                    CW = Rt.Spell.Trim()
+                    CW = Dr(0).Spell.Trim()
                 Else
                     CW = "????"
                 End If
@@ -173,7 +172,7 @@ Partial Module GM
             End If
             Tone &= Spell
         Next
-        Return (Tone.Trim)
+        Return Tone.Trim
     End Function
 
     Public Function ToTele(ByVal Sor As String, ByVal CT As ChineseType) As String
@@ -189,16 +188,14 @@ Partial Module GM
                     Case GM.ChineseType.Simplified
                         Dim Dr() As DSet.TelecodeCNRow = GDS.TelecodeCN.Select("uword='" & C & "'")
                         If Dr.Length > 0 Then
-                            Dim Rt As DSet.TelecodeCNRow = Dr(0)
-                            CW = Rt.tcode.Trim
+                            CW = Dr(0).tcode.Trim
                         Else
                             CW = "????"
                         End If
                     Case Else
                         Dim Dr() As DSet.TelecodeTWRow = GDS.TelecodeTW.Select("uword='" & C & "'")
                         If Dr.Length > 0 Then
-                            Dim Rt As DSet.TelecodeTWRow = Dr(0)
-                            CW = Rt.tcode.Trim
+                            CW = Dr(0).tcode.Trim
                         Else
                             CW = "????"
                         End If
@@ -223,7 +220,7 @@ Partial Module GM
                 PreNum = False
             End If
         Next
-        Return (Tone.Trim)
+        Return Tone.Trim
     End Function
 
     Public Sub loadPreference()
@@ -268,7 +265,7 @@ Partial Module GM
     End Sub
 
     Public Sub savePreference()
-        Dim f As String, xml As Xml.XmlDocument = New Xml.XmlDocument
+        Dim xml As Xml.XmlDocument = New Xml.XmlDocument
         Try
             xml.XmlResolver = Nothing
             xml.Load(My.Application.Info.DirectoryPath & "\config.xml")
