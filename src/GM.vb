@@ -132,13 +132,13 @@ Partial Module GM
     End Function
 
     Public Function GetPinYin(ByVal Sor As String) As String
-        Dim Dr() As DSet.PinyinRow, CW As String, C As Char, SPre As Char, Tone As String = "", Spell As String = "", PreNum As Boolean = False
+        Dim Dr() As DSet.PinyinRow, CW As String, C As Char, SPre As Char, Result As String = "", Spell As String = "", PreNum As Boolean = False
         Sor = StrConv(Sor, vbTraditionalChinese, &H804)
         For Each C In Sor.Trim.ToCharArray()
-            If Tone = "" Then
+            If Result = "" Then
                 SPre = CChar("")
             Else
-                SPre = Tone.Substring(Tone.Length - 1, 1)
+                SPre = Result.Substring(Result.Length - 1, 1)
             End If
 
             If Not Char.IsDigit(C) And Not Char.IsUpper(C) And Not Char.IsLower(C) And Not Char.IsPunctuation(C) And Not Char.IsSeparator(C) And Not Char.IsWhiteSpace(C) And Not Char.IsSymbol(C) Then
@@ -148,7 +148,7 @@ Partial Module GM
                 Else
                     CW = "????"
                 End If
-                If Tone = "" Or (SPre = " ") Or (Char.IsPunctuation(SPre) Or Char.IsSeparator(SPre) Or Char.IsWhiteSpace(SPre) Or Char.IsSymbol(SPre)) Then
+                If Result = "" Or (SPre = " ") Or (Char.IsPunctuation(SPre) Or Char.IsSeparator(SPre) Or Char.IsWhiteSpace(SPre) Or Char.IsSymbol(SPre)) Then
                     Spell = CW & " "
                 Else
                     Spell = " " & CW & " "
@@ -162,7 +162,7 @@ Partial Module GM
                         Spell = C.ToString
                     End If
                     If (Char.IsPunctuation(C) Or Char.IsSeparator(C) Or Char.IsWhiteSpace(C) Or Char.IsSymbol(C)) Then
-                        Tone = Tone.Trim
+                        Result = Result.Trim
                     End If
 
                 Else
@@ -170,18 +170,18 @@ Partial Module GM
                 End If
                 PreNum = False
             End If
-            Tone &= Spell
+            Result &= Spell
         Next
-        Return Tone.Trim
+        Return Result.Trim
     End Function
 
     Public Function ToTele(ByVal Sor As String, ByVal CT As ChineseType) As String
-        Dim C As Char, CW As String, Tone As String = "", SPre As Char, PreNum As Boolean = False
+        Dim C As Char, CW As String, Result As String = "", SPre As Char, PreNum As Boolean = False
         For Each C In Sor.Trim.ToCharArray()
-            If Tone = "" Then
+            If Result = "" Then
                 SPre = CChar("")
             Else
-                SPre = Tone.Substring(Tone.Length - 1, 1)
+                SPre = Result.Substring(Result.Length - 1, 1)
             End If
             If Not Char.IsDigit(C) And Not Char.IsUpper(C) And Not Char.IsLower(C) And Not Char.IsPunctuation(C) And Not Char.IsSeparator(C) And Not Char.IsWhiteSpace(C) And Not Char.IsSymbol(C) Then
                 Select Case CT
@@ -200,27 +200,27 @@ Partial Module GM
                             CW = "????"
                         End If
                 End Select
-                If Tone = "" Or SPre = " " Then
-                    Tone &= CW & " "
+                If Result = "" Or SPre = " " Then
+                    Result &= CW & " "
                 Else
-                    Tone &= " " & CW & " "
+                    Result &= " " & CW & " "
                 End If
 
                 PreNum = True
             Else
                 If PreNum Then
                     If C.ToString = " " Then
-                        Tone &= ""
+                        Result &= ""
                     Else
-                        Tone &= C.ToString
+                        Result &= C.ToString
                     End If
                 Else
-                    Tone &= C.ToString
+                    Result &= C.ToString
                 End If
                 PreNum = False
             End If
         Next
-        Return Tone.Trim
+        Return Result.Trim
     End Function
 
     Public Sub loadPreference()
